@@ -32,9 +32,11 @@ Public Class Form2
         Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & Form1.ThisSide & "\" & Form1.WhichButton, "IconPressPath", TextBox4.Text)
         Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & Form1.ThisSide & "\" & Form1.WhichButton, "Param", TextBox2.Text)
         Form1.Show()
+        Me.Hide()
     End Sub
     Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
         Form1.Show()
+        Me.Hide()
     End Sub
     Private Sub MenuItem3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem3.Click
         Application.Exit()
