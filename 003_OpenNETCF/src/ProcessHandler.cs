@@ -24,6 +24,7 @@ public class ProcessHandler
         return CreateProcess(Application, Parameters, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero, new ProcessInfo());
     }
 
+    [StructLayout(LayoutKind.Sequential)]
     private class ProcessInfo
     {
         public IntPtr hProcess = IntPtr.Zero;

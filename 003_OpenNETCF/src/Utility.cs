@@ -336,7 +336,7 @@ public class Utility
     public static string GetApplicationPath()
     {
         string filepath = System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase;        
-        return Path.GetDirectoryName(filepath) + "\\";
+        return Path.GetDirectoryName(new Uri(filepath).LocalPath) + "\\";
     }
 
     public static string GetApplicationPathEXE()
