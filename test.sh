@@ -9,7 +9,7 @@ packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //'
 runner="${packages%/}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 export MONO_IOMAP=all
 rm -f test-results.xml
-xvfb-run -a -s "-screen 0 1024x768x24" mono "$runner" */tests/bin/Debug/net48/*.Tests.dll -xml test-results.xml
+xvfb-run -a -s "-screen 0 1024x768x24" mono "$runner" */tests/bin/Debug/net48/*.Tests.dll -noshadow -xml test-results.xml
 [ -f test-results.xml ] || { echo "0 passed, 0 failed"; exit 1; }
 read -r passed failed < <(grep -o '<assembly [^>]*>' test-results.xml | awk '
   { for (i = 1; i <= NF; i++) { split($i, kv, "="); gsub(/"/, "", kv[2])
