@@ -221,7 +221,7 @@ public class HttpClient {
                     // Any other size goes to GraphicsUtil.ResizeImageEx, and the result is saved
                     // in the requested format.
                     Bitmap resizedImage = GraphicsUtil.ResizeImageEx(sourceFile, desiredImageWidth, desiredImageHeight);
-                    resizedImage.Save(filename, format);
+                    using (FileStream copy = File.Create(filename)) resizedImage.Save(copy, format);
                 }
             } catch (Exception) {
                 GC.Collect();
@@ -235,7 +235,7 @@ public class HttpClient {
                         streamWrite.BaseStream.Write(buf, 0, rcount);
                     }
                 }
-                File.Delete(filename);
+                if (filename != Files[key]) File.Delete(filename);
             }
 
             streamWrite.Write("\r\n");
