@@ -1,4 +1,5 @@
 using System;
+using System.IO;
 using Microsoft.Win32;
 
 /// <summary>
@@ -66,11 +67,12 @@ public static class SettingConfig
     }
 
     /// <summary>
-    /// The folder that opened and saved pictures go to, ending in a separator.
+    /// The folder that opened and saved pictures go to, ending in a separator; by default the
+    /// program's cache\org folder, written with this system's separator.
     /// </summary>
     public static string SavePictureLocation
     {
-        get { return Read("SavePictureLocation", Utility.GetApplicationPath() + PdaConstants.OriginalFolder).ToString(); }
+        get { return Read("SavePictureLocation", (Utility.GetApplicationPath() + PdaConstants.OriginalFolder).Replace('\\', Path.DirectorySeparatorChar)).ToString(); }
         set { Write("SavePictureLocation", value); }
     }
 

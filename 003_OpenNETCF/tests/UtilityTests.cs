@@ -52,7 +52,7 @@ public class UtilityTests : IDisposable
     public void SettingsHaveTheirDefaultsAndTheCheckStatusIsNeverStored()
     {
         Assert.Equal(2, SettingConfig.SendResolution);
-        Assert.Equal(Utility.GetApplicationPath() + PdaConstants.OriginalFolder, SettingConfig.SavePictureLocation);
+        Assert.Equal(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "cache", "org") + "/", SettingConfig.SavePictureLocation);
         Assert.Equal(PdaConstants.loginPage, SettingConfig.InetCheckURL);
         Assert.Equal(string.Empty, SettingConfig.UpdateError);
         Assert.Equal(0, SettingConfig.LogLevel);
