@@ -94,6 +94,7 @@ namespace GalveRio
             btnInbox.ForeColor = folder == MessageConfig.ConfigType.Inbox ? Skin.InboxButtonTextHighlight : Skin.InboxButtonText;
             btnSaved.ForeColor = folder == MessageConfig.ConfigType.Saved ? Skin.InboxButtonTextHighlight : Skin.InboxButtonText;
             mnuSave.Enabled = folder == MessageConfig.ConfigType.Inbox;
+            colFrom.Text = folder == MessageConfig.ConfigType.Sent ? "To" : "From";
             FillList();
         }
 

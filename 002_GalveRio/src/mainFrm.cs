@@ -40,6 +40,8 @@ namespace GalveRio
             tbMsg.Text = PdaConstants.m_tbMsgText;
             tbCaption.Text = PdaConstants.m_tbCapText;
             Skin.SetUIColors(this);
+            lbSlides.BackColor = Skin.ListBackColor;
+            lbSlides.ForeColor = Skin.ListForeColor;
         }
 
         /// <summary>
