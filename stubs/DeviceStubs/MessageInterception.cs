@@ -75,10 +75,15 @@ namespace Microsoft.WindowsMobile.PocketOutlook.MessageInterception
         /// Reopens the launcher registration of that id, with its stored condition and action.
         /// </summary>
         public MessageInterceptor(string applicationLauncherId)
-            : this(Stored(applicationLauncherId).Key)
+            : this(Stored(applicationLauncherId))
         {
             launcherId = applicationLauncherId;
-            MessageCondition = Stored(applicationLauncherId).Value;
+        }
+
+        private MessageInterceptor(KeyValuePair<InterceptionAction, MessageCondition> stored)
+            : this(stored.Key)
+        {
+            MessageCondition = stored.Value;
         }
 
         public MessageCondition MessageCondition { get; set; }
