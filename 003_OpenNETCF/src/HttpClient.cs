@@ -115,18 +115,19 @@ public class HttpClient {
 
         // Get a stream for writing to
         HttpWReq.ContentType = string.Format("multipart/form-data; boundary={0}", boundary);
-        // The boundary line "--" + boundary + CRLF is written once before the first part and again
-        // after every part. Each part therefore starts right after one boundary line.
-        string sEndBoundary = string.Format("--{0}\r\n", boundary);
+        // The boundary "--" + boundary is written once before the first part and again after every
+        // part. Each part starts with the CRLF that ends the boundary line, and "--" after the last
+        // boundary closes the body.
+        string sEndBoundary = string.Format("--{0}", boundary);
 
             StreamWriter streamWrite = new StreamWriter(HttpWReq.GetRequestStream());
                 //write the boundary
             streamWrite.Write(sEndBoundary);
 
-            // Each field part is a Content-Disposition header, a blank line, the value, a CRLF and
-            // the next boundary line.
+            // Each field part is a CRLF, a Content-Disposition header, a blank line, the value, a
+            // CRLF and the next boundary.
             foreach (string key in Fields.AllKeys) {
-                streamWrite.Write("Content-Disposition: form-data; name=\"" + key + "\"\r\n\r\n");
+                streamWrite.Write("\r\nContent-Disposition: form-data; name=\"" + key + "\"\r\n\r\n");
                 streamWrite.Write(Fields[key]);
                 streamWrite.Write("\r\n");
                 streamWrite.Write(sEndBoundary);
@@ -134,7 +135,7 @@ public class HttpClient {
 
 
             foreach (string key in Files.AllKeys) {
-                streamWrite.Write("Content-Disposition: form-data; name=\"" + key + "\"; filename=\"" + Path.GetFileName(Files[key]) + "\"\r\n");
+                streamWrite.Write("\r\nContent-Disposition: form-data; name=\"" + key + "\"; filename=\"" + Path.GetFileName(Files[key]) + "\"\r\n");
                 streamWrite.Write("Content-Type: application/octet-stream\r\n\r\n");
                 // The writer buffers text. It must be flushed before file bytes go straight to
                 // BaseStream, or the part headers would land after the file content.
@@ -154,6 +155,7 @@ public class HttpClient {
                 streamWrite.Write("\r\n");
                 streamWrite.Write(sEndBoundary);
             }
+            streamWrite.Write("--\r\n");
             streamWrite.Close();
 
 
@@ -187,21 +189,21 @@ public class HttpClient {
 
         // Get a stream for writing to
         HttpWReq.ContentType = string.Format("multipart/form-data; boundary={0}", boundary);
-        string sEndBoundary = string.Format("--{0}\r\n", boundary);
+        string sEndBoundary = string.Format("--{0}", boundary);
 
         StreamWriter streamWrite = new StreamWriter(HttpWReq.GetRequestStream());
         //write the boundary
         streamWrite.Write(sEndBoundary);
 
         foreach (string key in Fields.AllKeys) {
-            streamWrite.Write("Content-Disposition: form-data; name=\"" + key + "\"\r\n\r\n");
+            streamWrite.Write("\r\nContent-Disposition: form-data; name=\"" + key + "\"\r\n\r\n");
             streamWrite.Write(Fields[key]);
             streamWrite.Write("\r\n");
             streamWrite.Write(sEndBoundary);
         }
 
         foreach (string key in Files.AllKeys) {
-            streamWrite.Write("Content-Disposition: form-data; name=\"" + key + "\"; filename=\"" + Utility.GetFileNameAsJPEG(Files[key]) + "\"\r\n");
+            streamWrite.Write("\r\nContent-Disposition: form-data; name=\"" + key + "\"; filename=\"" + Utility.GetFileNameAsJPEG(Files[key]) + "\"\r\n");
             streamWrite.Write("Content-Type: application/octet-stream\r\n\r\n");
             streamWrite.Flush();
 
@@ -220,7 +222,7 @@ public class HttpClient {
                 else {
                     // Any other size goes to GraphicsUtil.ResizeImageEx, and the result is saved
                     // in the requested format.
-                    Bitmap resizedImage = GraphicsUtil.ResizeImageEx(sourceFile, desiredImageWidth, desiredImageHeight);
+                    using (Bitmap resizedImage = GraphicsUtil.ResizeImageEx(sourceFile, desiredImageWidth, desiredImageHeight))
                     using (FileStream copy = File.Create(filename)) resizedImage.Save(copy, format);
                 }
             } catch (Exception) {
@@ -241,6 +243,7 @@ public class HttpClient {
             streamWrite.Write("\r\n");
             streamWrite.Write(sEndBoundary);
         }
+        streamWrite.Write("--\r\n");
         streamWrite.Close();
 
 

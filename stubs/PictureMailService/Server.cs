@@ -346,14 +346,20 @@ namespace PictureMailService
         }
 
         /// <summary>
-        /// The multipart upload as HttpClient.UploadImages writes it: a delimiter line before each
-        /// part, a CRLF after each, and no closing delimiter.
+        /// The multipart upload: a delimiter line before each part, a CRLF after each, and the
+        /// closing delimiter at the end; a body without it is refused as incomplete.
         /// </summary>
         private void Upload(HttpListenerRequest request, HttpListenerResponse response, User user)
         {
             byte[] body = ReadAll(request.InputStream);
             string boundary = request.ContentType.Substring(request.ContentType.IndexOf("boundary=") + "boundary=".Length);
             byte[] delimiter = Encoding.ASCII.GetBytes("--" + boundary + "\r\n");
+            int close = IndexOf(body, Encoding.ASCII.GetBytes("\r\n--" + boundary + "--"), 0);
+            if (close < 0)
+            {
+                response.StatusCode = 400;
+                return;
+            }
             List<int> starts = new List<int>();
             for (int i = IndexOf(body, delimiter, 0); i >= 0; i = IndexOf(body, delimiter, i + delimiter.Length))
             {
@@ -363,7 +369,7 @@ namespace PictureMailService
             List<Element> files = new List<Element>();
             for (int p = 0; p < starts.Count; p++)
             {
-                int end = (p + 1 < starts.Count ? starts[p + 1] - delimiter.Length : body.Length) - 2;
+                int end = p + 1 < starts.Count ? starts[p + 1] - delimiter.Length - 2 : close;
                 int headerEnd = IndexOf(body, Encoding.ASCII.GetBytes("\r\n\r\n"), starts[p]);
                 if (headerEnd < 0 || headerEnd > end)
                 {
