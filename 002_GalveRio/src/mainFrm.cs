@@ -179,8 +179,11 @@ namespace GalveRio
             }
             if (result.Length == 0)
             {
-                service.uploadSend();
-                service.sendMsg();
+                result = service.uploadSend();
+                if (result.Length == 0)
+                {
+                    result = service.sendMsg();
+                }
                 service.cleanUp();
             }
             Cursor.Current = Cursors.Default;

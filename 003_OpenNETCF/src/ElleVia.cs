@@ -619,8 +619,9 @@ public class ElleVia
 
         return strSetupAlbumReturn;
     }
-    public void uploadSend()
+    public string uploadSend()
     {
+        string strUploadReturn = String.Empty;
         //--------------------------------
         // upload file
         //--------------------------------
@@ -674,10 +675,13 @@ public class ElleVia
         catch (Exception e)
         {
             Logger.ErrorLog(e.Message);
+            strUploadReturn = "Error uploading the pictures! Message not sent!";
         }
+        return strUploadReturn;
     }
-    public void sendMsg()
+    public string sendMsg()
     {
+        string strSendReturn = String.Empty;
 
         Logger.DebugLog("SendMsg");
 
@@ -734,12 +738,15 @@ public class ElleVia
             if (String.IsNullOrEmpty(sendResult) || sendResult.ToLower().IndexOf("sending") == -1)
             {
                 Logger.ErrorLog("Error Sending");
+                strSendReturn = "Error sending the message! Message not sent!";
             }
         }
         catch (Exception e)
         {
             Logger.ErrorLog(e.Message);
+            strSendReturn = "Error sending the message! Message not sent!";
         }
+        return strSendReturn;
     }
     private string getCaption(string fileName)
     {

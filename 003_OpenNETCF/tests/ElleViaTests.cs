@@ -199,8 +199,8 @@ public class ElleViaTests : IDisposable
         Assert.Equal(string.Empty, service.login());
         Assert.Equal(PdaConstants.albumNotCreatedMsg, service.preCleanup());
         Assert.Equal(string.Empty, service.setupAlbum());
-        service.uploadSend();
-        service.sendMsg();
+        Assert.Equal(string.Empty, service.uploadSend());
+        Assert.Equal(string.Empty, service.sendMsg());
         service.cleanUp();
 
         Assert.Equal(PdaConstants.albumNotCreatedMsg, service.preCleanup());
@@ -222,6 +222,24 @@ public class ElleViaTests : IDisposable
         client.UploadValues(PdaConstants.authUrl, login);
         string page = client.DownloadData(string.Format(new InboxConfig().MessageDetails, received.MessageID));
         Assert.True(page.IndexOf("first caption") < page.IndexOf("second caption") && page.Contains("first caption"));
+    }
+
+    [Fact]
+    public void SendingSaysSoWhenTheConnectionDropsAfterTheAlbumIsSetUp()
+    {
+        MMSMessage mms = new MMSMessage();
+        mms.ToAddress = Friend;
+        Slide slide = new Slide();
+        slide.FilePath = Path.Combine(data, "media", "p1.jpg");
+        mms.Slides.Add(slide);
+        ElleVia service = new ElleVia(Me, "secret", mms);
+        Assert.Equal(string.Empty, service.login());
+        Assert.Equal(string.Empty, service.setupAlbum());
+
+        server.Stop();
+
+        Assert.NotEqual(string.Empty, service.uploadSend());
+        Assert.NotEqual(string.Empty, service.sendMsg());
     }
 
     [Fact]
