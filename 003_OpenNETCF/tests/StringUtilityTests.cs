@@ -62,13 +62,15 @@ public class StringUtilityTests
         File.WriteAllLines(Path.Combine(device, "contacts.txt"), new[]
         {
             "Bob\tSmith\t(555) 123-4567",
-            "Ann\t\t\tann@mail.example"
+            "Ann\t\t\tann@mail.example",
+            "Cy\t\t\tcy@mail.org"
         });
         Environment.SetEnvironmentVariable("DEVICE_FOLDER", device);
         try
         {
             Assert.Equal("Smith, Bob", StringUtility.GetContactName("5551234567"));
             Assert.Equal("Ann", StringUtility.GetContactName("Ann <ann@mail.example>"));
+            Assert.Equal("Cy", StringUtility.GetContactName("cy@mail.org"));
             Assert.Equal("5550000000", StringUtility.GetContactName("5550000000"));
         }
         finally

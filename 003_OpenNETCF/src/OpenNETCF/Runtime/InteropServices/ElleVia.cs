@@ -140,14 +140,14 @@ public class StringUtility
 	}
 
 	/// <summary>
-	/// Inputs of 8 or fewer or more than 15 characters are returned as given. Others are reduced to
-	/// digits by removing separators at fixed positions. For example, "1-555-123-4567" and "(555)
-	/// 123-4567" both become 5551234567.
+	/// Inputs of 8 or fewer or more than 15 characters, and email addresses, are returned as given.
+	/// Others are reduced to digits by removing separators at fixed positions. For example,
+	/// "1-555-123-4567" and "(555) 123-4567" both become 5551234567.
 	/// </summary>
 	public static string formatPhone(string x)
 	{
 		double d = 0.0;
-		if (x.Length <= 8 || x.Length > 15)
+		if (x.Length <= 8 || x.Length > 15 || x.IndexOf('@') != -1)
 			return x;
 
 		if (x.StartsWith("1-"))
