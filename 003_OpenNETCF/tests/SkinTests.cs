@@ -36,6 +36,25 @@ public class SkinTests : IDisposable
     }
 
     [Fact]
+    public void UpdateWritesAFileThatLoadsAgainAndABrokenFileKeepsTheDefaults()
+    {
+        Directory.CreateDirectory(Path.GetDirectoryName(skinFile));
+        File.WriteAllText(skinFile, "<configuration><Skin><add key=\"StartMenuBackground\" value=\"Sea &amp; Sun\\bg.jpg\" /><add key=\"GridColor\" value=\"#FF8000\" /></Skin></configuration>");
+        Skin.DefaultSkin = "Sunset";
+        Skin.RefreshSkin();
+
+        Skin.Update();
+        Skin.RefreshSkin();
+
+        Assert.Contains("value=\"Sea &amp; Sun\\bg.jpg\"", File.ReadAllText(skinFile));
+        Assert.Equal(Color.FromArgb(255, 128, 0), Skin.GridColor);
+
+        File.WriteAllText(skinFile, "<configuration><Skin><add key=\"GridColor\" value=\"#FF8000\"></Skin>");
+        Skin.RefreshSkin();
+        Assert.Equal(Color.FromArgb(0x43, 0x71, 0xAD), Skin.GridColor);
+    }
+
+    [Fact]
     public void HexToColorReadsBothCasesWithOrWithoutTheHash()
     {
         Assert.Equal(Color.FromArgb(0x21, 0x37, 0x54), SkinHelper.HexToColor("#213754"));

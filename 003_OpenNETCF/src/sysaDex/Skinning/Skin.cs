@@ -47,14 +47,15 @@ namespace sysaDex.Skinning {
         /// </summary>
         public static String DefaultSkin {
             get { 
-                 RegistryKey cfg = Registry.LocalMachine.CreateSubKey("SOFTWARE\\sysaDexMail");
-                 string skinName =  cfg.GetValue("DefaultSkin","Default").ToString();
-                 return skinName;
+                 using (RegistryKey cfg = Registry.LocalMachine.CreateSubKey("SOFTWARE\\sysaDexMail")) {
+                     string skinName =  cfg.GetValue("DefaultSkin","Default").ToString();
+                     return skinName;
+                 }
             
             }
             set { 
-                RegistryKey cfg = Registry.LocalMachine.CreateSubKey("SOFTWARE\\sysaDexMail");
-                cfg.SetValue("DefaultSkin",value);
+                using (RegistryKey cfg = Registry.LocalMachine.CreateSubKey("SOFTWARE\\sysaDexMail"))
+                    cfg.SetValue("DefaultSkin",value);
         }
         }
 
@@ -122,14 +123,19 @@ namespace sysaDex.Skinning {
             m_settings.Add("InboxSaved", @"Default\Inbox_btn_rt.png");
             
 
-            // If the chosen skin file does not exist, the defaults above stay in force.
-            // m_settingsPath is still set, so Update will create the file at that path.
+            // If the chosen skin file does not exist or is not well-formed XML, the defaults above
+            // stay in force. m_settingsPath is still set, so Update will write the file at that path.
             string skin = DefaultSkin;
             m_settingsPath = Path.Combine(SkinFolder, skin + ".xml");
             if (File.Exists(m_settingsPath)) {
 
                 XmlDocument doc = new XmlDocument();
-                doc.Load(m_settingsPath);
+                try {
+                    doc.Load(m_settingsPath);
+                }
+                catch (XmlException) {
+                    return;
+                }
                 XmlNodeList nodeList = doc.SelectNodes("/configuration/Skin/add");
                 if (m_settings == null) {
                     m_settings = new NameValueCollection();
@@ -208,11 +214,11 @@ namespace sysaDex.Skinning {
             for (int i = 0; i < m_settings.Count; i++) {
                 writer.WriteStartElement("add");
                 writer.WriteStartAttribute("key", String.Empty);
-                writer.WriteRaw(m_settings.GetKey(i));
+                writer.WriteString(m_settings.GetKey(i));
                 writer.WriteEndAttribute();
 
                 writer.WriteStartAttribute("value", String.Empty);
-                writer.WriteRaw(m_settings.Get(i));
+                writer.WriteString(m_settings.Get(i));
                 writer.WriteEndAttribute();
 
                 writer.WriteEndElement();

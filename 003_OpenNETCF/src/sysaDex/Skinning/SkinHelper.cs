@@ -34,7 +34,7 @@ namespace sysaDex.Skinning
         /// </summary>
         public static Color HexToColor(string hexColor)
         {
-            if (hexColor != string.Empty)
+            if (hexColor.Trim() != string.Empty)
             {
                 hexColor = hexColor.Trim();
                 if (hexColor[0] == '#')
