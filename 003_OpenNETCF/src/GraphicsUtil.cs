@@ -51,7 +51,8 @@ public class GraphicsUtil
             {
                 SizeF stringSize = gr.MeasureString(text, stLightText);
                 // Centring example: width 100 and a text width of 40 give x = (100 - 40) / 2 = 30.
-                gr.DrawString(text, stLightText, new SolidBrush(Color.DarkGray), (width - stringSize.Width) / 2f, (height - stringSize.Height) / 2f);
+                using (SolidBrush brush = new SolidBrush(Color.DarkGray))
+                    gr.DrawString(text, stLightText, brush, (width - stringSize.Width) / 2f, (height - stringSize.Height) / 2f);
             }
         }
         return returnImage;
@@ -62,6 +63,8 @@ public class GraphicsUtil
     /// </summary>
     public static Bitmap ResizeImage(Bitmap image, int width, int height)
     {
+        bool retried = false;
+    retry:
         try
         {
             Bitmap cropImage = new Bitmap(width, height);
@@ -71,12 +74,13 @@ public class GraphicsUtil
             }
             return cropImage;
         }
-        catch (OutOfMemoryException)
+        catch (OutOfMemoryException) when (!retried)
         {
-            // force GC and try again
+            // force GC and try again, once
             GC.Collect();
             GC.WaitForPendingFinalizers();
-            return ResizeImage(image, width, height);
+            retried = true;
+            goto retry;
         }
     }
 
@@ -87,6 +91,8 @@ public class GraphicsUtil
 
     public static Bitmap ResizeImageEx(string fileName, int desiredImageWidth, int desiredImageHeight, bool OnlyResizeIfWider)
 {
+        bool retried = false;
+    retry:
         try
         {
             ImagingFactory imgFactory = new ImagingFactoryClass();
@@ -122,17 +128,20 @@ public class GraphicsUtil
 
             return ImageUtils.IBitmapImageToBitmap(bitmapImage);
         }
-        catch (COMException)
+        catch (COMException) when (!retried)
         {
-            // force GC and try again
+            // force GC and try again, once
             GC.Collect();
             GC.WaitForPendingFinalizers();
-            return ResizeImageEx(fileName, desiredImageWidth, desiredImageHeight);
+            retried = true;
+            goto retry;
         }
     }
 
     public static Size getLargeBitmapDimensions(string fileName)
 {
+        bool retried = false;
+    retry:
         try
         {
             ImagingFactory imgFactory = new ImagingFactoryClass();
@@ -145,12 +154,13 @@ public class GraphicsUtil
             image.GetImageInfo(out imgInfo);
             return new Size((int)imgInfo.Width, (int)imgInfo.Height);
         }
-        catch (COMException)
+        catch (COMException) when (!retried)
         {
-            // force GC and try again
+            // force GC and try again, once
             GC.Collect();
             GC.WaitForPendingFinalizers();
-            return getLargeBitmapDimensions(fileName);
+            retried = true;
+            goto retry;
         }
     }
 

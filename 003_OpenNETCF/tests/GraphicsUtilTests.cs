@@ -3,6 +3,7 @@ using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
 using System.Text;
+using System.Threading.Tasks;
 using Xunit;
 
 public class GraphicsUtilTests : IDisposable
@@ -28,6 +29,17 @@ public class GraphicsUtilTests : IDisposable
         Assert.Equal(new Size(48, 144), GraphicsUtil.ResizeImage(100, 300, 176, 144, true));
         Assert.Equal(new Size(100, 133), GraphicsUtil.ResizeImage(75, 100, 100, 200, false));
         Assert.Equal(new Size(75, 100), GraphicsUtil.ResizeImage(75, 100, 100, 200, true));
+    }
+
+    [Fact]
+    public void ResizingToABitmapTooLargeToAllocateFailsAfterOneRetry()
+    {
+        using (Bitmap picture = new Bitmap(4, 3))
+        {
+            Task<Exception> resize = Task.Run(() => Record.Exception(() => GraphicsUtil.ResizeImage(picture, 60000, 60000)));
+            Assert.True(resize.Wait(30000));
+            Assert.IsType<OutOfMemoryException>(resize.Result);
+        }
     }
 
     [Fact]
