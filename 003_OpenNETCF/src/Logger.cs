@@ -73,12 +73,12 @@ using System.IO;
 
             //this variable contains the time when error occuring - also name to the log file.
             string sYear = DateTime.Now.Year.ToString();
-            string sMonth = DateTime.Now.Month.ToString();
+            string sMonth = DateTime.Now.Month.ToString("00");
 
-            string sDay = DateTime.Now.Day.ToString();
+            string sDay = DateTime.Now.Day.ToString("00");
 
-            // Parts are not zero-padded: month 3 and day 7 add "37". Fixed on first use, so the
-            // file name does not change while the process runs.
+            // Month and day are zero-padded: month 3 and day 7 add "0307". Fixed on first use, so
+            // the file name does not change while the process runs.
             sErrorTime = sYear + sMonth + sDay;
 
             //set the path of the log file.

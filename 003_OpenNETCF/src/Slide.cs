@@ -35,6 +35,7 @@ public class Slide
 			{
 				resized = GraphicsUtil.CreateTextImage("Picture is too large to display", 320, 240);
 			}
+			using (resized)
 			using (MemoryStream ms = new MemoryStream())
 			{
 				if (resized != null)

@@ -287,13 +287,15 @@ public class Utility
         try
         {
             HttpWebRequest objHttpWebRequest = WebRequest.Create(SettingConfig.InetCheckURL) as HttpWebRequest;
-            HttpWebResponse objHttpWebResponse = (HttpWebResponse)objHttpWebRequest.GetResponse();
-            objHttpWebRequest.Abort();
+            using (HttpWebResponse objHttpWebResponse = (HttpWebResponse)objHttpWebRequest.GetResponse())
+            {
+                objHttpWebRequest.Abort();
 
-			if(objHttpWebResponse.StatusCode == HttpStatusCode.OK)
-		    {
-			    return true;
-		    }
+                if(objHttpWebResponse.StatusCode == HttpStatusCode.OK)
+                {
+                    return true;
+                }
+            }
         }
         catch (WebException we) 
         {

@@ -232,6 +232,7 @@ namespace GardaRo
                 (this.Height - 1), 
                 (baseTextBox.Location.X + baseTextBox.Width),
                 (this.Height - 1));
+            borderPen.Dispose();
         }
 
         private void selvenoTextBox_KeyUp(object sender, KeyEventArgs e)
