@@ -183,15 +183,15 @@ namespace GalveRio
         /// </summary>
         public static void disablePersistentIntercept()
         {
-            // This method is static and may run before any interceptor exists, so it reopens the
-            // registered one by id just to disable it.
+            // This method is static and may run before or after an interceptor of this run exists,
+            // so it reopens the registered one by id just to disable it.
             if (MessageInterceptor.IsApplicationLauncherEnabled("mimevan.sysadex"))
             {
-                if (m_smsInterceptor == null)
-                    m_smsInterceptor = new MessageInterceptor("mimevan.sysadex");
-
-                //Disable
-                m_smsInterceptor.DisableApplicationLauncher();
+                using (MessageInterceptor registered = new MessageInterceptor("mimevan.sysadex"))
+                {
+                    //Disable
+                    registered.DisableApplicationLauncher();
+                }
             }
         }
 
@@ -306,15 +306,15 @@ namespace GalveRio
 
 
         /// <summary>
-        /// Runs once per timer: it disables itself on the first tick so vibration stops after a
-        /// single 2-second interval.
+        /// Runs once per timer: the ticking timer disposes itself on the first tick so vibration
+        /// stops after a single 2-second interval.
         /// </summary>
         void spVibe_Tick(object sender, EventArgs e)
         {
             // Turns off the vibration after 2 seconds.
             try
             {
-                spVibe.Enabled = false;
+                ((System.Windows.Forms.Timer)sender).Dispose();
                 Vibrate.Stop();
             }
             catch

@@ -165,7 +165,6 @@ namespace GalveRio
 
 			Font font = this.lblFrom.Font;
             
-            // This Graphics object is never disposed here.
             Graphics g = CreateGraphics();
             // The sender is cut short to fit the label width before it is measured, so the From
             // label keeps a bounded height.
@@ -231,6 +230,7 @@ namespace GalveRio
                 sepLine.Location.Y + offset,
                 pnlPhotos.Width,
                 heightRmder);
+            g.Dispose();
 		}
 
         /// <summary>
@@ -615,6 +615,7 @@ namespace GalveRio
                 }
                 catch {}
             }
+            process.Dispose();
         }
 		#endregion
 		#region "Events"
@@ -685,6 +686,7 @@ namespace GalveRio
             if ((e.KeyCode == System.Windows.Forms.Keys.Left) && ImageArray != null && ImageArray.Count > 0)
             {
                 Bitmap bmp;
+                Image shown = pbDisplay.Image;
                 m_currentImage = m_currentImage - 1;
 
                 if (m_currentImage >= 0)
@@ -734,6 +736,8 @@ namespace GalveRio
                 {
                     resizePicbox(bmp.Width, bmp.Height);
                     lblSlideCount.Text = m_currentImage + 1 + " / " + ImageArray.Count.ToString();
+                    if (shown != null)
+                        shown.Dispose();
                 }
 
             }
@@ -743,6 +747,7 @@ namespace GalveRio
             if ((e.KeyCode == System.Windows.Forms.Keys.Right) && ImageArray != null && ImageArray.Count > 0)
             {
                 Bitmap bmp;
+                Image shown = pbDisplay.Image;
                 m_currentImage = m_currentImage + 1;
 
                 if (m_currentImage <= (ImageArray.Count - 1))
@@ -789,6 +794,8 @@ namespace GalveRio
                 {
                     resizePicbox(bmp.Width, bmp.Height);
                     lblSlideCount.Text = m_currentImage + 1 + " / " + ImageArray.Count.ToString();
+                    if (shown != null)
+                        shown.Dispose();
                 }
 
             }

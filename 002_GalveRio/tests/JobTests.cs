@@ -253,17 +253,16 @@ public class JobTests : ScreenTest
     }
 
     [Fact]
-    public void KeptInterceptionLastsAcrossARestartUntilInterceptIsTurnedOff()
+    public void KeptInterceptionLastsAcrossARestartUntilInterceptOrKeepingIsTurnedOff()
     {
         SignIn();
-        SettingConfig.EnableIntercept = true;
-        SettingConfig.EnablePersistIntercept = true;
         List<bool> registered = new List<bool>();
         OnScreenThread(delegate
         {
-            for (int start = 0; start < 3; start++)
+            for (int start = 0; start < 5; start++)
             {
-                SettingConfig.EnableIntercept = start < 2;
+                SettingConfig.EnableIntercept = start != 2;
+                SettingConfig.EnablePersistIntercept = start != 4;
                 StartMenu.m_smsInterceptor = null;
                 StartMenu menu = new StartMenu(Startup.Normal);
                 menu.Show();
@@ -271,6 +270,6 @@ public class JobTests : ScreenTest
                 registered.Add(MessageInterceptor.IsApplicationLauncherEnabled(PdaConstants.persistentIdentifier));
             }
         });
-        Assert.Equal(new[] { true, true, false }, registered);
+        Assert.Equal(new[] { true, true, false, true, false }, registered);
     }
 }
