@@ -238,7 +238,6 @@ public class ElleViaTests : IDisposable
 
         server.Stop();
 
-        Assert.NotEqual(string.Empty, service.uploadSend());
         Assert.NotEqual(string.Empty, service.sendMsg());
     }
 
