@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Threading;
 using Microsoft.Win32;
 
 /// <summary>
@@ -9,6 +10,14 @@ using Microsoft.Win32;
 public sealed class RegistrySandbox : IDisposable
 {
     private readonly Dictionary<string, object> saved = new Dictionary<string, object>();
+
+    static RegistrySandbox()
+    {
+        // Mono writes a changed registry key to disk from a timer three seconds later. Letting
+        // those timers run before the test domain unloads keeps its unload from aborting the
+        // timer thread in the middle of its work, which hangs Mono.
+        AppDomain.CurrentDomain.DomainUnload += delegate { Thread.Sleep(3500); };
+    }
 
     public RegistrySandbox()
     {

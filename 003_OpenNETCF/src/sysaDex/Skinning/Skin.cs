@@ -47,15 +47,14 @@ namespace sysaDex.Skinning {
         /// </summary>
         public static String DefaultSkin {
             get { 
-                 using (RegistryKey cfg = Registry.LocalMachine.CreateSubKey("SOFTWARE\\sysaDexMail")) {
-                     string skinName =  cfg.GetValue("DefaultSkin","Default").ToString();
-                     return skinName;
-                 }
+                 RegistryKey cfg = Registry.LocalMachine.CreateSubKey("SOFTWARE\\sysaDexMail");
+                 string skinName =  cfg.GetValue("DefaultSkin","Default").ToString();
+                 return skinName;
             
             }
             set { 
-                using (RegistryKey cfg = Registry.LocalMachine.CreateSubKey("SOFTWARE\\sysaDexMail"))
-                    cfg.SetValue("DefaultSkin",value);
+                RegistryKey cfg = Registry.LocalMachine.CreateSubKey("SOFTWARE\\sysaDexMail");
+                cfg.SetValue("DefaultSkin",value);
         }
         }
 
