@@ -34,9 +34,9 @@ namespace sysaDex.Skinning
         /// </summary>
         public static Color HexToColor(string hexColor)
         {
-            if (hexColor.Trim() != string.Empty)
+            hexColor = hexColor.Trim();
+            if (hexColor != string.Empty)
             {
-                hexColor = hexColor.Trim();
                 if (hexColor[0] == '#')
                     hexColor = hexColor.Substring(1, hexColor.Length - 1);
                 string r = hexColor.Substring(0, 2);
