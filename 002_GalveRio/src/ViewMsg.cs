@@ -354,7 +354,7 @@ namespace GalveRio
                         // The panel is shrunk to fit the resized bitmap before the image is
                         // assigned.
                         resizePicbox(bmp.Width, bmp.Height);
-                        pbDisplay.Image = (System.Drawing.Image)bmp;
+                        pbDisplay.Image = bmp;
                     }
                     // The counter is rebuilt from ImageArray.Count, which can differ from the
                     // count set in the constructor.
@@ -698,7 +698,7 @@ namespace GalveRio
                     if (bmp != null)
                     {
                         // fit to PictureBox window.
-                        pbDisplay.Image = (System.Drawing.Image)bmp;
+                        pbDisplay.Image = bmp;
 
                     }
                     else
@@ -711,7 +711,7 @@ namespace GalveRio
                         if (bmp != null)
                         {
                             // fit to PictureBox window.
-                            pbDisplay.Image = (System.Drawing.Image)bmp;
+                            pbDisplay.Image = bmp;
                         }
                     }
 
@@ -726,7 +726,7 @@ namespace GalveRio
                     if (bmp != null)
                     {
                         // fit to PictureBox window.
-                        pbDisplay.Image = (System.Drawing.Image)bmp;
+                        pbDisplay.Image = bmp;
                     }
                 }
 
@@ -760,7 +760,7 @@ namespace GalveRio
                     if (bmp != null)
                     {
                         // fit to PictureBox window.
-                        pbDisplay.Image = (System.Drawing.Image)bmp;
+                        pbDisplay.Image = bmp;
                     }
                     else
                     {
@@ -770,7 +770,7 @@ namespace GalveRio
                         if (bmp != null)
                         {
                             // fit to PictureBox window.
-                            pbDisplay.Image = (System.Drawing.Image)bmp;
+                            pbDisplay.Image = bmp;
                         }
                     }
 
@@ -786,7 +786,7 @@ namespace GalveRio
                     if (bmp != null)
                     {
                         // fit to PictureBox window.
-                        pbDisplay.Image = (System.Drawing.Image)bmp;
+                        pbDisplay.Image = bmp;
                     }
                 }
 

@@ -216,7 +216,7 @@ public class ElleVia
 
             while (queue.Count > 0)
             {
-                string url = (string)queue.Dequeue();
+                string url = queue.Dequeue();
                 if (String.IsNullOrEmpty(url))
                 {
                     continue;
@@ -562,7 +562,7 @@ public class ElleVia
 
             // first step, figure out a album to hold temp message
             string albumResult = pdaWebClient.DownloadData("http://pictures.sprintpcs.com/pda/album/index.do?page=");
-            bool haveAlbumTitled = (albumResult.ToLower().IndexOf("PixMailUpload".ToLower()) != -1 ? true : false);
+            bool haveAlbumTitled = albumResult.ToLower().IndexOf("PixMailUpload".ToLower()) != -1;
             if (!haveAlbumTitled)
             {
                 albumResult = pdaWebClient.DownloadData("http://pictures.sprintpcs.com/pda/album/create.do?clicksource=&page=");
@@ -581,7 +581,7 @@ public class ElleVia
             }
 
             albumResult = pdaWebClient.DownloadData("http://pictures.sprintpcs.com/pda/album/index.do?page=");
-            haveAlbumTitled = (albumResult.ToLower().IndexOf("PixMailUpload".ToLower()) != -1 ? true : false);
+            haveAlbumTitled = albumResult.ToLower().IndexOf("PixMailUpload".ToLower()) != -1;
             if (haveAlbumTitled)
             {
                 string EditAlbumURL = String.Empty;
@@ -768,7 +768,7 @@ public class ElleVia
 
             // first step, figure out a album to hold temp message
             string albumResult = pdaWebClient.DownloadData("http://pictures.sprintpcs.com/pda/album/index.do?page=");
-            bool haveAlbumTitled = (albumResult.ToLower().IndexOf("PixMailUpload".ToLower()) != -1 ? true : false);
+            bool haveAlbumTitled = albumResult.ToLower().IndexOf("PixMailUpload".ToLower()) != -1;
             if (haveAlbumTitled)
             {
                 string EditAlbumURL = String.Empty;

@@ -211,10 +211,9 @@ public class GraphicsUtil
     /// Row-major RGB with 3 bytes per pixel and alpha dropped. A 2x2 bitmap gives 12 bytes, and
     /// pixel (1,0) starts at index 3.
     /// </summary>
-    private static byte[] ConvBitmapToArray(Bitmap p_bmp)
+    private static byte[] ConvBitmapToArray(Bitmap bmp)
     {
         int idx = 0;
-        Bitmap bmp = p_bmp;
         byte[] rgb = new byte[bmp.Width * bmp.Height * 3];
 
         for (int y = 0; y <= bmp.Height - 1; y++)

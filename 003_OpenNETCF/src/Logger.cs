@@ -69,7 +69,7 @@ using System.IO;
 
             // Built only when empty, so every later StartSession in the process writes this first
             // time again.
-            sLogFormat = " <== " + DateTime.Now.ToShortDateString().ToString() + " " + DateTime.Now.ToLongTimeString().ToString() + " ==> ";
+            sLogFormat = " <== " + DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToLongTimeString() + " ==> ";
 
             //this variable contains the time when error occuring - also name to the log file.
             string sYear = DateTime.Now.Year.ToString();

@@ -34,10 +34,7 @@ namespace sysaDex.Skinning {
         /// </summary>
         private static string SkinFolder {
             get {  
-                string m_settingsPath = Utility.GetApplicationPath();
-                m_settingsPath += "\\Skins\\";
-
-                return m_settingsPath;
+                return Utility.GetApplicationPath() + "\\Skins\\";
             }
         }
 
@@ -48,8 +45,7 @@ namespace sysaDex.Skinning {
         public static String DefaultSkin {
             get { 
                  RegistryKey cfg = Registry.LocalMachine.CreateSubKey("SOFTWARE\\sysaDexMail");
-                 string skinName =  cfg.GetValue("DefaultSkin","Default").ToString();
-                 return skinName;
+                 return cfg.GetValue("DefaultSkin","Default").ToString();
             
             }
             set { 
@@ -66,8 +62,7 @@ namespace sysaDex.Skinning {
             get {
                 ArrayList al = new ArrayList();
 
-                string m_settingsPath = SkinFolder;
-                string[] files = Directory.GetFiles(m_settingsPath);
+                string[] files = Directory.GetFiles(SkinFolder);
                 foreach(string file in files){
                     if(Path.GetExtension(file).ToLower() == ".xml"){
                         al.Add(Path.GetFileNameWithoutExtension(file));
@@ -235,85 +230,73 @@ namespace sysaDex.Skinning {
         /// </summary>
         public static Color TextBoxBackColorSP {
             get {
-                Color c = SkinHelper.HexToColor(m_settings.Get("TextBoxBackColorSP"));
-                return c;
+                return SkinHelper.HexToColor(m_settings.Get("TextBoxBackColorSP"));
             }
         }
 
         public static Color TextBoxBackColorPPC {
             get {
-                Color c = SkinHelper.HexToColor(m_settings.Get("TextBoxBackColorPPC"));
-                return c;
+                return SkinHelper.HexToColor(m_settings.Get("TextBoxBackColorPPC"));
             }
         }
 
         public static Color FormBackColor {
             get {
-                Color c = SkinHelper.HexToColor(m_settings.Get("FormBackColor"));
-                return c;
+                return SkinHelper.HexToColor(m_settings.Get("FormBackColor"));
             }
         }
 
         public static Color TextBoxForeColor {
             get {
-                Color c = SkinHelper.HexToColor(m_settings.Get("TextBoxForeColor"));
-                return c;
+                return SkinHelper.HexToColor(m_settings.Get("TextBoxForeColor"));
             }
         }
 
         public static Color LabelForeColor {
             get {
-                Color c = SkinHelper.HexToColor(m_settings.Get("LabelForeColor"));
-                return c;
+                return SkinHelper.HexToColor(m_settings.Get("LabelForeColor"));
             }
         }
 
         public static Color GridColor {
             get {
-                Color c = SkinHelper.HexToColor(m_settings.Get("GridColor"));
-                return c;
+                return SkinHelper.HexToColor(m_settings.Get("GridColor"));
             }
         }
 
         public static Color ListForeColor {
             get {
-                Color c = SkinHelper.HexToColor(m_settings.Get("ListForeColor"));
-                return c;
+                return SkinHelper.HexToColor(m_settings.Get("ListForeColor"));
             }
         }
 
         public static Color ListBackColor {
             get {
-                Color c = SkinHelper.HexToColor(m_settings.Get("ListBackColor"));
-                return c;
+                return SkinHelper.HexToColor(m_settings.Get("ListBackColor"));
             }
         }
 
         public static Color ListSelectedBackColor {
             get {
-                Color c = SkinHelper.HexToColor(m_settings.Get("ListSelectedBackColor"));
-                return c;
+                return SkinHelper.HexToColor(m_settings.Get("ListSelectedBackColor"));
             }
         }
 
         public static Color ListSelectedForeColor {
             get {
-                Color c = SkinHelper.HexToColor(m_settings.Get("ListSelectedForeColor"));
-                return c;
+                return SkinHelper.HexToColor(m_settings.Get("ListSelectedForeColor"));
             }
         }
 
         public static Color InboxButtonText {
             get {
-                Color c = SkinHelper.HexToColor(m_settings.Get("InboxButtonText"));
-                return c;
+                return SkinHelper.HexToColor(m_settings.Get("InboxButtonText"));
             }
         }
 
         public static Color InboxButtonTextHighlight {
             get {
-                Color c = SkinHelper.HexToColor(m_settings.Get("InboxButtonTextHighlight"));
-                return c;
+                return SkinHelper.HexToColor(m_settings.Get("InboxButtonTextHighlight"));
             }
         }
 
