@@ -19,9 +19,7 @@ Public Class Form1
     ''' four. For example, PictureBox7 at (94, 161) is column 2, row 3, which is App6.
     ''' </summary>
     Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox1.Click
-        Dim TemporaryString As String
-        TemporaryString = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App0", "Path", ""), String)
-        Form2.TextBox1.Text = TemporaryString
+        Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App0", "Path", ""), String)
         ' This must be set before the reads below, because they build their key path from it.
         WhichButton = "App0"
         ' Example: with Side 2 chosen, this reads value Path from
@@ -40,9 +38,7 @@ Public Class Form1
     ''' Same steps as PictureBox1, for slot App1.
     ''' </summary>
     Private Sub PictureBox2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox2.Click
-        Dim TemporaryString As String
-        TemporaryString = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App1", "Path", ""), String)
-        Form2.TextBox1.Text = TemporaryString
+        Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App1", "Path", ""), String)
         WhichButton = "App1"
         Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Path", ""), String)
         Form2.TextBox2.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Param", ""), String)
@@ -52,9 +48,7 @@ Public Class Form1
     End Sub
 
     Private Sub PictureBox3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox3.Click
-        Dim TemporaryString As String
-        TemporaryString = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App2", "Path", ""), String)
-        Form2.TextBox1.Text = TemporaryString
+        Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App2", "Path", ""), String)
         WhichButton = "App2"
         Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Path", ""), String)
         Form2.TextBox2.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Param", ""), String)
@@ -64,9 +58,7 @@ Public Class Form1
     End Sub
 
     Private Sub PictureBox4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox4.Click
-        Dim TemporaryString As String
-        TemporaryString = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App3", "Path", ""), String)
-        Form2.TextBox1.Text = TemporaryString
+        Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App3", "Path", ""), String)
         WhichButton = "App3"
         Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Path", ""), String)
         Form2.TextBox2.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Param", ""), String)
@@ -76,9 +68,7 @@ Public Class Form1
     End Sub
 
     Private Sub PictureBox5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox5.Click
-        Dim TemporaryString As String
-        TemporaryString = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App4", "Path", ""), String)
-        Form2.TextBox1.Text = TemporaryString
+        Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App4", "Path", ""), String)
         WhichButton = "App4"
         Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Path", ""), String)
         Form2.TextBox2.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Param", ""), String)
@@ -88,9 +78,7 @@ Public Class Form1
     End Sub
 
     Private Sub PictureBox6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox6.Click
-        Dim TemporaryString As String
-        TemporaryString = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App5", "Path", ""), String)
-        Form2.TextBox1.Text = TemporaryString
+        Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App5", "Path", ""), String)
         WhichButton = "App5"
         Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Path", ""), String)
         Form2.TextBox2.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Param", ""), String)
@@ -100,9 +88,7 @@ Public Class Form1
     End Sub
 
     Private Sub PictureBox7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox7.Click
-        Dim TemporaryString As String
-        TemporaryString = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App6", "Path", ""), String)
-        Form2.TextBox1.Text = TemporaryString
+        Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App6", "Path", ""), String)
         WhichButton = "App6"
         Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Path", ""), String)
         Form2.TextBox2.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Param", ""), String)
@@ -112,9 +98,7 @@ Public Class Form1
     End Sub
 
     Private Sub PictureBox8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox8.Click
-        Dim TemporaryString As String
-        TemporaryString = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App7", "Path", ""), String)
-        Form2.TextBox1.Text = TemporaryString
+        Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App7", "Path", ""), String)
         WhichButton = "App7"
         Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Path", ""), String)
         Form2.TextBox2.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Param", ""), String)
@@ -124,9 +108,7 @@ Public Class Form1
     End Sub
 
     Private Sub PictureBox9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox9.Click
-        Dim TemporaryString As String
-        TemporaryString = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App8", "Path", ""), String)
-        Form2.TextBox1.Text = TemporaryString
+        Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App8", "Path", ""), String)
         WhichButton = "App8"
         Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Path", ""), String)
         Form2.TextBox2.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Param", ""), String)
@@ -136,9 +118,7 @@ Public Class Form1
     End Sub
 
     Private Sub PictureBox10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox10.Click
-        Dim TemporaryString As String
-        TemporaryString = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App9", "Path", ""), String)
-        Form2.TextBox1.Text = TemporaryString
+        Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App9", "Path", ""), String)
         WhichButton = "App9"
         Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Path", ""), String)
         Form2.TextBox2.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Param", ""), String)
@@ -148,9 +128,7 @@ Public Class Form1
     End Sub
 
     Private Sub PictureBox11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox11.Click
-        Dim TemporaryString As String
-        TemporaryString = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App10", "Path", ""), String)
-        Form2.TextBox1.Text = TemporaryString
+        Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App10", "Path", ""), String)
         WhichButton = "App10"
         Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Path", ""), String)
         Form2.TextBox2.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Param", ""), String)
@@ -163,9 +141,7 @@ Public Class Form1
     ''' Last slot. App11 ends the zero-based range of twelve.
     ''' </summary>
     Private Sub PictureBox12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox12.Click
-        Dim TemporaryString As String
-        TemporaryString = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App11", "Path", ""), String)
-        Form2.TextBox1.Text = TemporaryString
+        Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\APLauncher\App11", "Path", ""), String)
         WhichButton = "App11"
         Form2.TextBox1.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Path", ""), String)
         Form2.TextBox2.Text = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\HTC\Biotouch\" & ThisSide & "\" & WhichButton, "Param", ""), String)

@@ -48,8 +48,8 @@ Public Class Form2
     Private Sub Form2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim node As TreeNode = New TreeNode()
         Try
-            node.ImageIndex = 1
-            node.SelectedImageIndex = 0
+            node.ImageIndex = icoClose
+            node.SelectedImageIndex = icoOpen
             node.Text = "\"
 
             'Add the root to the treeView control
