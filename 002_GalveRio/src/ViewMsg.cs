@@ -263,12 +263,12 @@ namespace GalveRio
 
                 for (int i = 0; i < (m_pmm.PictureIDs.Count); i++)
                 {
-                    string filePath = (string)m_pmm.PictureIDs[i];
+                    string mediaID = (string)m_pmm.PictureIDs[i];
 
                     // Video previews are also cached as .jpg, in the same medium folder as picture
                     // previews.
                     filename = Utility.GetApplicationPath() +
-                            @"cache\medium\" + filePath.Replace('/', '-') + ".jpg";
+                            @"cache\medium\" + mediaID.Replace('/', '-') + ".jpg";
 
                     // check if file exists -- in MEDIUM format
                     if (System.IO.File.Exists(filename))
@@ -293,7 +293,7 @@ namespace GalveRio
                         // The expected path is added right after the call without checking the
                         // file exists. A failed download leaves an entry that later fails to load.
                         mms.DownloadMediumThumbnail(
-                            filePath,
+                            mediaID,
                             MessageConfig.MediaType.Picture,
                             m_currentFolder);
                         try
@@ -306,10 +306,10 @@ namespace GalveRio
 
                 for (int i = 0; i < (m_pmm.VideoIDs.Count); i++)
                 {
-                    String filePath = (String)m_pmm.VideoIDs[i];
+                    String mediaID = (String)m_pmm.VideoIDs[i];
 
                     filename =   Utility.GetApplicationPath() +
-                            @"cache\medium\" + filePath.Replace('/', '-') + ".jpg";
+                            @"cache\medium\" + mediaID.Replace('/', '-') + ".jpg";
 
                     // check if file exists -- in MEDIUM format
                     if (System.IO.File.Exists(filename))
@@ -330,7 +330,7 @@ namespace GalveRio
                             mms.login();
                         }
                         mms.DownloadMediumThumbnail(
-                            filePath,
+                            mediaID,
                             MessageConfig.MediaType.Video,
                             m_currentFolder);
                         try
@@ -398,22 +398,22 @@ namespace GalveRio
             Cursor.Current = System.Windows.Forms.Cursors.WaitCursor;
             // The media ID is rebuilt from the cache file name by turning '-' back into '/'. This
             // only matches PictureIDs/VideoIDs if the ID had no '-' of its own.
-            String originalPath = System.IO.Path.GetFileNameWithoutExtension((string)ImageArray[m_currentImage]);
+            String mediaID = System.IO.Path.GetFileNameWithoutExtension((string)ImageArray[m_currentImage]);
             ElleVia mms = null;
             string origPath = string.Empty;
 
-            if (!string.IsNullOrEmpty(originalPath))
+            if (!string.IsNullOrEmpty(mediaID))
             {
                 // change from - to / for MMS fetch
-                originalPath = originalPath.Replace('-', '/');
+                mediaID = mediaID.Replace('-', '/');
 
-                if (m_pmm.PictureIDs.Contains(originalPath))
+                if (m_pmm.PictureIDs.Contains(mediaID))
                 {
                     // Originals are saved as ID plus ".jpg" first. A file whose content checks as
                     // GIF is then renamed to ".gif", so a saved original can be under either
                     // extension.
                     origPath = SettingConfig.SavePictureLocation +
-                            originalPath.Replace('/', '-') + ".jpg";
+                            mediaID.Replace('/', '-') + ".jpg";
                     
 
                     if (System.IO.File.Exists(origPath) ||
@@ -448,7 +448,7 @@ namespace GalveRio
                             mms.login();
                         }
                         mms.DownloadOriginal(
-                            originalPath,
+                            mediaID,
                             MessageConfig.MediaType.Picture,
                             m_currentFolder);
                         // After a download, the file is assumed to be at origPath. If the download
@@ -461,10 +461,10 @@ namespace GalveRio
                         launchFile(origPath);
                     }
                 }
-                else if (m_pmm.VideoIDs.Contains(originalPath))
+                else if (m_pmm.VideoIDs.Contains(mediaID))
                 {
                     origPath = SettingConfig.SavePictureLocation +
-                            originalPath.Replace('/', '-') + ".3gp";
+                            mediaID.Replace('/', '-') + ".3gp";
 
                     if (System.IO.File.Exists(origPath))
                     {
@@ -477,12 +477,12 @@ namespace GalveRio
                             mms = new ElleVia(SettingConfig.PhoneNumber,
                                 SettingConfig.PicturePassword,
                                 null);
-                            // Videos log in with login(false) while pictures use login(); the
-                            // difference is decided inside the unshown ElleVia class.
+                            // Videos log in with login(false) while pictures use login(): the
+                            // sign-in then sends the browser name without its language.
                             mms.login(false);
                         }
                         mms.DownloadOriginal(
-                            originalPath,
+                            mediaID,
                             MessageConfig.MediaType.Video,
                             m_currentFolder);
                         launchFile(origPath);
@@ -508,19 +508,19 @@ namespace GalveRio
             // logs in again.
             for (int f = 0; f < ImageArray.Count; f++)
             {
-                String originalPath = System.IO.Path.GetFileNameWithoutExtension((string)ImageArray[f]);
+                String mediaID = System.IO.Path.GetFileNameWithoutExtension((string)ImageArray[f]);
                 ElleVia mms = null;
                 String origPath = string.Empty;
 
-                if (!string.IsNullOrEmpty(originalPath))
+                if (!string.IsNullOrEmpty(mediaID))
                 {
                     // change from - to / for MMS fetch
-                    originalPath = originalPath.Replace('-', '/');
+                    mediaID = mediaID.Replace('-', '/');
 
-                    if (m_pmm.PictureIDs.Contains(originalPath))
+                    if (m_pmm.PictureIDs.Contains(mediaID))
                     {
                         origPath = SettingConfig.SavePictureLocation +
-                                originalPath.Replace('/', '-') + ".jpg";
+                                mediaID.Replace('/', '-') + ".jpg";
 
                         if (System.IO.File.Exists(origPath) || System.IO.File.Exists(origPath.Replace(".jpg", ".gif")))
                         {
@@ -547,7 +547,7 @@ namespace GalveRio
                                 mms.login();
                             }
                             mms.DownloadOriginal(
-                                originalPath,
+                                mediaID,
                                 MessageConfig.MediaType.Picture,
                                 m_currentFolder);
                             if (GraphicsUtil.IsValidGifFormat(origPath))
@@ -557,10 +557,10 @@ namespace GalveRio
                             }
                         }
                     }
-                    else if (m_pmm.VideoIDs.Contains(originalPath))
+                    else if (m_pmm.VideoIDs.Contains(mediaID))
                     {
                         origPath = SettingConfig.SavePictureLocation +
-                                originalPath.Replace('/', '-') + ".3gp";
+                                mediaID.Replace('/', '-') + ".3gp";
 
                         if (!System.IO.File.Exists(origPath))
                         {
@@ -572,7 +572,7 @@ namespace GalveRio
                                 mms.login(false);
                             }
                             mms.DownloadOriginal(
-                                originalPath,
+                                mediaID,
                                 MessageConfig.MediaType.Video,
                                 m_currentFolder);
                         }

@@ -407,7 +407,7 @@ public class ElleVia
 
     private string DownloadToCache(string ImageId, MessageConfig.MediaSize mediaSize, MessageConfig.MediaType mediaType, string thumbSize, MessageConfig.ConfigType cType)
     {
-        string strLoginReturn = string.Empty;
+        string strDownloadReturn = string.Empty;
 
         IMessageConfig msgConfig = MessageConfig.CreateMessageConfig(cType);
 
@@ -472,15 +472,15 @@ public class ElleVia
         catch (WebException we)
         {
             Logger.ErrorLog(we.Message);
-            strLoginReturn = "Connection Failure! Make sure you are connected to the Internet.";
+            strDownloadReturn = "Connection Failure! Make sure you are connected to the Internet.";
         }
         catch (ArgumentNullException ane)
         {
             Logger.ErrorLog(ane.Message);
-            strLoginReturn = "Your phone number and password do not match! Message not sent!";
+            strDownloadReturn = "Your phone number and password do not match! Message not sent!";
         }
 
-        return strLoginReturn;
+        return strDownloadReturn;
 
 
     }
@@ -761,7 +761,7 @@ public class ElleVia
     }
     public string preCleanup()
     {
-        string strSetupAlbumReturn = String.Empty;
+        string strPreCleanupReturn = String.Empty;
         try
         {
             Match matchCredential;
@@ -794,17 +794,17 @@ public class ElleVia
             }
             else
             {
-                strSetupAlbumReturn = "Album PixMailUpload was not created!";
+                strPreCleanupReturn = "Album PixMailUpload was not created!";
             }
         }
         catch (Exception e)
         {
             Logger.ErrorLog(e.Message);
-            strSetupAlbumReturn = "Your phone number and password do not match! Message not sent!";
+            strPreCleanupReturn = "Your phone number and password do not match! Message not sent!";
         }
 
 
-        return strSetupAlbumReturn;
+        return strPreCleanupReturn;
     }
 
     public void cleanUp()
